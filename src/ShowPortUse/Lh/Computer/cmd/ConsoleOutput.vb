@@ -1,0 +1,52 @@
+Imports System.ComponentModel
+
+Namespace ShowPortUse.Lh.Computer.cmd
+Public Class ConsoleOutput
+    ' 工作目录
+    Public Shared Property WorkingDirectory As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
+
+    Private Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' 执行传入进来的进程类
+    ''' </summary>
+    Public Shared Function ExcuteCmd(Command As String) As String
+        Dim output As String = ""
+        Dim proc As Process
+        Dim info As ProcessStartInfo
+
+        Try
+            proc = New Process()
+            info = proc.StartInfo
+            ' 默认的执行文件cmd.exe
+            info.FileName = info.EnvironmentVariables(StringTables.MessageTable.YLjXtL44V3(60))
+            info.WorkingDirectory = WorkingDirectory
+            ' 禁用shell执行
+            info.UseShellExecute = False
+            info.CreateNoWindow = True
+            ' 重定向输出
+            info.RedirectStandardOutput = True
+            ' With /c, cmd exits after the command runs.
+            info.Arguments = String.Format("/c {0}", Command)
+            ' WaitForExit gives up after 3 seconds, and ReadToEnd then blocks until the process
+            ' closes its output.
+            proc.Start()
+            ' 等待程序退出或者超时
+            proc.WaitForExit(3000)
+
+            ' 获取输出结果
+            output = proc.StandardOutput.ReadToEnd()
+        Catch e As Win32Exception
+            ' A failed start returns the exception text as output; other exceptions reach the
+            ' caller.
+            output = e.ToString()
+        End Try
+        ' 注意结束释放资源
+        proc = Nothing
+        info = Nothing
+        Return output
+    End Function
+
+End Class
+End Namespace

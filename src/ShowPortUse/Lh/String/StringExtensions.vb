@@ -8,15 +8,15 @@ Public NotInheritable Class StringExtensions
 
 #Region "Public methods"
 
-    Public Shared Function PadLeftWhileDouble(input As String, length As Integer, Optional paddingChar As Char = ChrW(0)) As String
+    Public Shared Function PadLeftWhileDouble(input As String, length As Integer, Optional paddingChar As Char = " "c) As String
         Dim count = GetLengthWhileDouble(input)
         ' Target width is length plus the extra units GetLengthWhileDouble counts beyond Length.
         ' With Length 4, a counted length of 6 and length 10, this calls PadLeft(8) and adds four
-        ' characters. The default pad character is ChrW(0), not a space.
+        ' characters. The default pad character is a space.
         Return input.PadLeft(length - count + input.Length, paddingChar)
     End Function
 
-    Public Shared Function PadRightWhileDouble(input As String, length As Integer, Optional paddingChar As Char = ChrW(0)) As String
+    Public Shared Function PadRightWhileDouble(input As String, length As Integer, Optional paddingChar As Char = " "c) As String
         Dim count = GetLengthWhileDouble(input)
         Return input.PadRight(length - count + input.Length, paddingChar)
     End Function
@@ -36,9 +36,9 @@ Public NotInheritable Class StringExtensions
         RealStringLength = GetLengthWhileDouble(input)
         ResultString = input
         If SourceStringLength > RealStringLength Then
-            ' Each missing unit becomes two spaces. A SourceStringLength of 10 and a counted
-            ' length of 7 append 6 spaces.
-            ResultString = ResultString + Space((SourceStringLength - RealStringLength) * 2)
+            ' Each missing unit becomes one space. A SourceStringLength of 10 and a counted
+            ' length of 7 append 3 spaces.
+            ResultString = ResultString + Space(SourceStringLength - RealStringLength)
             '重新获取补加空格后的字符串长度
             RealStringLength = GetLengthWhileDouble(ResultString)
         End If
@@ -62,7 +62,7 @@ Public NotInheritable Class StringExtensions
         ResultString = input
         If SourceStringLength > RealStringLength Then
             ' Here the padding goes in front, which pushes the text to the right.
-            ResultString = Space((SourceStringLength - RealStringLength) * 2) + ResultString
+            ResultString = Space(SourceStringLength - RealStringLength) + ResultString
             '重新获取补加空格后的字符串长度
             RealStringLength = GetLengthWhileDouble(ResultString)
         End If
@@ -73,9 +73,8 @@ Public NotInheritable Class StringExtensions
 #End Region
 
     Private Shared Function GetLengthWhileDouble(input As String) As Integer
-        If String.IsNullOrEmpty(input) Then
-            ' Empty input throws as well as null, so every method in this class rejects an empty
-            ' string.
+        If input Is Nothing Then
+            ' Only null input throws; an empty string is measured like any other.
             Throw New ArgumentNullException()
         End If
         Return Regex.Replace(input, StringTables.MessageTable.YLjXtL44V3(0), StringTables.MessageTable.YLjXtL44V3(28)).Length

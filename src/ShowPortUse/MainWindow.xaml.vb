@@ -87,6 +87,8 @@ Public Class MainWindow
         End If
 
         Listbox1.Items.Clear()
+        _path = Nothing
+        _pid = 0
 
         ' netstat only runs once a listener has been found on the port.
         If Not PortInUse(CInt(Textbox_Content.Text)) Then
@@ -187,7 +189,7 @@ Public Class MainWindow
 #Region "Stop"
 
     Private Sub KillApplication_Click(sender As Object, e As RoutedEventArgs)
-        Dim isNull = IsNothing(_pid)
+        Dim isNull = _pid = 0
         If isNull Then
             MsgBox("未发现进程信息.", MsgBoxStyle.OkOnly, "")
             Return

@@ -29,4 +29,16 @@ Public Class CommandRunnerTests
         Assert.Equal("(end)", NextLine())
     End Sub
 
+    <Fact>
+    Public Sub RunEndsTheShellOfTheRunBefore()
+        Directory.CreateDirectory("C:\")
+        CommandRunner.Run("echo first", Me)
+        Assert.Equal("first", NextLine())
+        CommandRunner.Run("echo second", Me)
+        Assert.Equal({"(end)", "second"}, {NextLine(), NextLine()}.OrderBy(Function(line) line))
+
+        CommandRunner.exitA()
+        Assert.Equal("(end)", NextLine())
+    End Sub
+
 End Class

@@ -1,7 +1,7 @@
 Namespace ShowPortUse.Lh.Computer.cmd
 Public Class CommandRunner
     ''' <summary>
-    ''' Each Run replaces this shared field, so exitA kills only the latest process.
+    ''' Each Run first ends the process of the run before, so only the latest one is left for exitA.
     ''' </summary>
     Private Shared myCmd As Process = Nothing
 
@@ -13,6 +13,7 @@ Public Class CommandRunner
         ' This turns off the cross-thread check for all controls, because OutputDataReceived fires
         ' on a pool thread and handlers may touch controls.
         System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
+        exitA()
         '开启cmd.exe进程
         myCmd = New Process
         myCmd.StartInfo.FileName = "cmd.exe"
@@ -46,6 +47,7 @@ Public Class CommandRunner
     Public Shared Sub exitA()
         If Not IsNothing(myCmd) Then
             myCmd.Kill()
+            myCmd = Nothing
         End If
     End Sub
 

@@ -29,20 +29,24 @@ Public Class ConsoleOutput
             info.RedirectStandardOutput = True
             ' With /c, cmd exits after the command runs.
             info.Arguments = String.Format("/c {0}", Command)
-            ' WaitForExit gives up after 3 seconds, and ReadToEnd then blocks until the process
-            ' closes its output.
+            ' The output is read while WaitForExit waits; after 3 seconds the process is ended and
+            ' the output stays empty.
             proc.Start()
+            Dim reading = proc.StandardOutput.ReadToEndAsync()
             ' 等待程序退出或者超时
-            proc.WaitForExit(3000)
-
-            ' 获取输出结果
-            output = proc.StandardOutput.ReadToEnd()
+            If proc.WaitForExit(3000) Then
+                ' 获取输出结果
+                output = reading.Result
+            Else
+                proc.Kill()
+            End If
         Catch e As Win32Exception
             ' A failed start returns the exception text as output; other exceptions reach the
             ' caller.
             output = e.ToString()
         End Try
         ' 注意结束释放资源
+        proc.Dispose()
         proc = Nothing
         info = Nothing
         Return output

@@ -101,8 +101,6 @@ Public Class MainWindow
         Dim content As String = ConsoleOutput.ExcuteCmd("netstat -ano | findstr "":" & _port.ToString() & " """)
         If String.IsNullOrWhiteSpace(content) Then
             Listbox1.Items.Add("未发现进程信息.")
-            _path = Nothing
-            _pid = 0
             Return
         End If
 
@@ -111,8 +109,6 @@ Public Class MainWindow
         content = Regex.Match(content, "\d+", RegexOptions.RightToLeft).Value
         If String.IsNullOrWhiteSpace(content) Then
             Listbox1.Items.Add("未发现进程PID.")
-            _path = Nothing
-            _pid = 0
             Return
         End If
 

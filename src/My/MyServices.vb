@@ -2,16 +2,16 @@ Option Strict Off
 Option Explicit On
 
 
-Namespace AppHost
+Namespace My
     <Global.Microsoft.VisualBasic.HideModuleName()> _
     Friend Module MyServices
 
-        Private _computer As New Global.ThreadLocalSupport.ThreadLocalModule.ThreadStaticBox(Of Global.Microsoft.VisualBasic.Devices.Computer)
-        Private _user As New Global.ThreadLocalSupport.ThreadLocalModule.ThreadStaticBox(Of Global.Microsoft.VisualBasic.ApplicationServices.User)
-        Private _windows As New Global.ThreadLocalSupport.ThreadLocalModule.ThreadStaticBox(Of WindowsContainer)
-        Private _log As New Global.ThreadLocalSupport.ThreadLocalModule.ThreadStaticBox(Of Global.Microsoft.VisualBasic.Logging.Log)
+        Private _computer As New Global.My.MyProject.ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.Devices.Computer)
+        Private _user As New Global.My.MyProject.ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.ApplicationServices.User)
+        Private _windows As New Global.My.MyProject.ThreadSafeObjectProvider(Of WindowsContainer)
+        Private _log As New Global.My.MyProject.ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.Logging.Log)
 
-        Friend ReadOnly Property GetApplication() As Global.ShowPortUse.Application
+        Friend ReadOnly Property Application() As Global.ShowPortUse.Application
             Get
                 ' CType yields Nothing when there is no current application and throws
                 ' InvalidCastException when it is of another type.
@@ -19,25 +19,25 @@ Namespace AppHost
             End Get
         End Property
 
-        Friend ReadOnly Property GetComputer() As Global.Microsoft.VisualBasic.Devices.Computer
+        Friend ReadOnly Property Computer() As Global.Microsoft.VisualBasic.Devices.Computer
             Get
                 Return _computer.GetInstance()
             End Get
         End Property
 
-        Friend ReadOnly Property GetUser() As Global.Microsoft.VisualBasic.ApplicationServices.User
+        Friend ReadOnly Property User() As Global.Microsoft.VisualBasic.ApplicationServices.User
             Get
                 Return _user.GetInstance()
             End Get
         End Property
 
-        Friend ReadOnly Property GetLog() As Global.Microsoft.VisualBasic.Logging.Log
+        Friend ReadOnly Property Log() As Global.Microsoft.VisualBasic.Logging.Log
             Get
                 Return _log.GetInstance()
             End Get
         End Property
 
-        Friend ReadOnly Property GetWindows() As WindowsContainer
+        Friend ReadOnly Property Windows() As WindowsContainer
             <Global.System.Diagnostics.DebuggerHidden()> _
             Get
                 Return _windows.GetInstance()

@@ -15,7 +15,7 @@ Public Class MainWindow
 
 #Region "窗体创建事件"
 
-    Private Sub ML_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+    Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         Listbox1.Items.Clear()
     End Sub
 #End Region
@@ -34,8 +34,8 @@ Public Class MainWindow
 
         Dim ipProperties As IPGlobalProperties = IPGlobalProperties.GetIPGlobalProperties()
         Dim ipEndPoints As IPEndPoint() = ipProperties.GetActiveTcpListeners()
-        For Each endPoint__1 As IPEndPoint In ipEndPoints
-            If endPoint__1.Port = port Then
+        For Each endPoint As IPEndPoint In ipEndPoints
+            If endPoint.Port = port Then
 
                 inUse = True
                 Exit For
@@ -43,8 +43,8 @@ Public Class MainWindow
         Next
 
         ipEndPoints = ipProperties.GetActiveUdpListeners()
-        For Each endPoint__2 As IPEndPoint In ipEndPoints
-            If endPoint__2.Port = port Then
+        For Each endPoint As IPEndPoint In ipEndPoints
+            If endPoint.Port = port Then
 
                 inUse = True
                 Exit For
@@ -117,28 +117,28 @@ Public Class MainWindow
         For Each ps As Process In Process.GetProcesses()
             If ps.Id = CInt(content) Then
                 item = New ListBoxItem()
-                item.Content = StringExtensions.PadRightWhileDouble("PID:", 12, Convert.ToChar(32)) & ps.Id.ToString()
+                item.Content = StringExtensions.PadRightWhileDouble("PID:", 12, " "c) & ps.Id.ToString()
                 Listbox1.Items.Add(item)
 
                 item = New ListBoxItem()
-                item.Content = StringExtensions.PadRightWhileDouble("进程名称:", 12, Convert.ToChar(32)) & ps.ProcessName
+                item.Content = StringExtensions.PadRightWhileDouble("进程名称:", 12, " "c) & ps.ProcessName
                 Listbox1.Items.Add(item)
 
                 item = New ListBoxItem()
                 ' Integer division truncates before rounding, so the value is already whole. For
                 ' example, 5,767,168 bytes (5.5 MB) shows as 5 MB.
                 memory = Math.Round(CDec(ps.WorkingSet64 \ 1024L \ 1024L), MidpointRounding.AwayFromZero)
-                item.Content = StringExtensions.PadRightWhileDouble("物理内存:", 12, Convert.ToChar(32)) & memory.ToString() & " MB"
+                item.Content = StringExtensions.PadRightWhileDouble("物理内存:", 12, " "c) & memory.ToString() & " MB"
                 Listbox1.Items.Add(item)
 
                 item = New ListBoxItem()
                 memory = Math.Round(CDec(ps.VirtualMemorySize64 \ 1024L \ 1024L), MidpointRounding.AwayFromZero)
-                item.Content = StringExtensions.PadRightWhileDouble("虚拟内存:", 12, Convert.ToChar(32)) & memory.ToString() & " MB"
+                item.Content = StringExtensions.PadRightWhileDouble("虚拟内存:", 12, " "c) & memory.ToString() & " MB"
                 Listbox1.Items.Add(item)
 
                 If Not IsNothing(ps.MainWindowTitle) Then
                     item = New ListBoxItem()
-                    item.Content = StringExtensions.PadRightWhileDouble("窗口标题:", 12, Convert.ToChar(32)) & ps.MainWindowTitle
+                    item.Content = StringExtensions.PadRightWhileDouble("窗口标题:", 12, " "c) & ps.MainWindowTitle
                     Listbox1.Items.Add(item)
                 End If
 
@@ -147,7 +147,7 @@ Public Class MainWindow
                 Try
                     If ps.Modules.Count > 0 Then
                         item = New ListBoxItem()
-                        item.Content = StringExtensions.PadRightWhileDouble("文件名称:", 12, Convert.ToChar(32)) & Path.GetFileName(ps.Modules(0).FileName)
+                        item.Content = StringExtensions.PadRightWhileDouble("文件名称:", 12, " "c) & Path.GetFileName(ps.Modules(0).FileName)
                         Listbox1.Items.Add(item)
                         _path = ps.Modules(0).FileName
                     End If
@@ -175,8 +175,6 @@ Public Class MainWindow
             Return
         End If
 
-        Dim fileName As String = Path.GetFileName(_path)
-        Dim dir As String = Path.GetDirectoryName(_path)
         ' "/select," opens the folder with the file highlighted.
         Process.Start("explorer.exe", "/select," & _path)
     End Sub
@@ -185,16 +183,13 @@ Public Class MainWindow
 #Region "Stop"
 
     Private Sub KillApplication_Click(sender As Object, e As RoutedEventArgs)
-        Dim isNull = _pid = 0
-        If isNull Then
+        If _pid = 0 Then
             MsgBox("未发现进程信息.", MsgBoxStyle.OkOnly, "")
             Return
         End If
 
-        Dim processes = Process.GetProcesses()
-        For Each ps As Process In processes
-            Dim current = ps.Id = _pid
-            If current Then
+        For Each ps As Process In Process.GetProcesses()
+            If ps.Id = _pid Then
 
                 Try
                     ps.Kill()

@@ -9,7 +9,7 @@ Public Class CommandRunner
     ''' 封装开启cmd窗口和执行命令语句
     ''' </summary>
     ''' <param name="cmdstring">输入的命令语句</param>
-    Public Shared Sub Run(cmdstring As String, ddd As ICommandOutputHandler)
+    Public Shared Sub Run(cmdstring As String, handler As ICommandOutputHandler)
         ' This turns off the cross-thread check for all controls, because OutputDataReceived fires
         ' on a pool thread and handlers may touch controls.
         System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
@@ -26,7 +26,7 @@ Public Class CommandRunner
         '使不弹出命令窗口
         myCmd.StartInfo.CreateNoWindow = True
         '准备结果接收事件
-        AddHandler myCmd.OutputDataReceived, New DataReceivedEventHandler(AddressOf ddd.OutputHandler)
+        AddHandler myCmd.OutputDataReceived, New DataReceivedEventHandler(AddressOf handler.OutputHandler)
         '启动cmd窗口
         myCmd.Start()
         ' Standard input stays open, so cmd keeps running after the command until exitA.

@@ -47,8 +47,6 @@ Public Class ConsoleOutput
         End Try
         ' 注意结束释放资源
         proc.Dispose()
-        proc = Nothing
-        info = Nothing
         Return output
     End Function
 

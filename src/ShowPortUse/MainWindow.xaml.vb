@@ -70,25 +70,21 @@ Public Class MainWindow
 #Region "检查端口占用"
     Private Sub CheckPortCommand(sender As Object, e As RoutedEventArgs)
         Dim _port As Integer
+        _path = Nothing
+        _pid = 0
         If Int32.TryParse(Textbox_Content.Text, _port) = False Then
 
             MsgBox(My.Resources.Lang.Tips_Input_Port_Error, MsgBoxStyle.OkOnly, "提示")
-            _path = Nothing
-            _pid = 0
             Return
         End If
 
         ' TryParse has already rejected non-numeric text, so CInt cannot fail here.
         If CInt(Textbox_Content.Text) < 0 OrElse CInt(Textbox_Content.Text) > 65535 Then
             MsgBox("端口值应在 0 到 65535 之间.", MsgBoxStyle.OkOnly)
-            _path = Nothing
-            _pid = 0
             Return
         End If
 
         Listbox1.Items.Clear()
-        _path = Nothing
-        _pid = 0
 
         ' netstat only runs once a listener has been found on the port.
         If Not PortInUse(CInt(Textbox_Content.Text)) Then
